@@ -24,6 +24,8 @@ Partial Public Class mFrmSK2130
     ''' this form opened.
     ''' </summary>
     Private mblnDBOpen As Boolean
+    ''' <summary>画面定義が読めずに閉じた時 True</summary>
+    Private mbln画面定義Err As Boolean
 
     Private mstr画面定義_File As String = "\INI\SK2130_担当者会員非会員売上一覧表.xml"
     Private mstrXml画面定義_File As String
@@ -306,6 +308,12 @@ Partial Public Class mFrmSK2130
     Private Sub FrmSK2130_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Shown
         Dim lngWork As Integer
 
+        ' Load の中で閉じても Shown が起きる環境があるため、画面定義が読めなかった時はここで閉じる
+        If mbln画面定義Err Then
+            Me.Enabled = True
+            Me.Close()
+            Exit Sub
+        End If
 
         With gFrmプリント範囲
             ' Attached before ShowDialog so the dialog's events reach this form while it is open.
@@ -337,7 +345,7 @@ Partial Public Class mFrmSK2130
             'ヘッダーコントロール
             Call .CntHP.mcntHP_Init()
             .CntHP.mcntHP_NAME(0) = gHeaderTitle    '表題
-            .CntHP.mcntHP_NAME(1) = gstrName
+            .CntHP.mcntHP_NAME(1) = gstrIni名称
             .CntHP.mcntHP_NAME(2) = gstrVER
             .CntHP.mcntHP_NAME(3) = "店舗番号:"
             .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
@@ -345,6 +353,7 @@ Partial Public Class mFrmSK2130
             .CntHP.mcntHP_NAME(6) = Format(gintIni端末, "####0")
             .CntHP.mcntHP_NAME(7) = "担当者:"
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "####0")
+            .glngIni担当者 = glngIni担当者
 
             'プリンタ設定
             If Len(mXml画面定義.Xmlプリンター.Trim()) > 0 Then
@@ -463,6 +472,8 @@ Partial Public Class mFrmSK2130
             ' then runs FormClosed, which writes the settings back.
             .ShowDialog()
 
+            ' 使用不可のままでは Close が効かない環境があるため、閉じる前に使用可にする
+            Me.Enabled = True
             Me.Close()
 
         End With
@@ -562,6 +573,7 @@ Partial Public Class mFrmSK2130
                 pobjErrReport = Nothing
                 '閉じる
                 sr.Close()
+                mbln画面定義Err = True
                 Me.Close()
 
             End Try

@@ -1,0 +1,88 @@
+''' <summary>
+''' 帳票（ジョブ3 F5 表示、ジョブ4 F6 即印字、ジョブ5 F7 ＰＤＦ）。売上例（sub売上例追加）から手で計算した数字を見る。
+''' </summary>
+Public Class 帳票テスト
+
+    Public Sub New()
+        subテストデータ初期化()
+        subファイル初期化()
+        sub売上例追加()
+    End Sub
+
+    Private Shared Sub sub基準日(ByVal frm As Frmプリント範囲.mFrmプリント範囲)
+        frm.txt日付From.Text = "2025/06/11"
+    End Sub
+
+    ''' <summary>山田（店舗1）の合計行：客数3 点数5 ｾｯﾄ率1.7 金額6,300 構成比100.00% 前年3,000 前年比210.00%</summary>
+    Private Shared Sub sub山田の行を確かめる(ByVal str帳票 As String)
+        Assert.Contains("担当者会員非会員売上一覧", str帳票)
+        Assert.Contains("本店", str帳票)
+        Dim str山田 As String = str帳票.Split(ControlChars.Lf).First(Function(l) l.Contains("山田"))
+        Assert.Matches("3 +5 +1\.7 +6,300 +100\.00% +3,000 +210\.00%", str山田)
+        ' 店舗1 の店舗計にだけ出る週の金額（6,300+6,000）と、全店の店舗合計
+        Assert.Contains("12,300", str帳票)
+        Assert.Contains("店舗合計", str帳票)
+    End Sub
+
+    <Fact>
+    Public Sub F5表示でプレビューに担当者の行と店舗計が出る()
+        Dim str帳票 As String = Nothing
+        Dim lstMsg As List(Of String) = fncプログラム実行(
+            Sub(frm)
+                sub基準日(frm)
+                frm.CntFP.cntFkey_Down_Chk(5)
+            End Sub,
+            Function(frm)
+                If Not TypeOf frm Is mFrmRptPrint Then Return False
+                Dim vwr As DataDynamics.ActiveReports.ReportViewer = frm.Controls.OfType(Of DataDynamics.ActiveReports.ReportViewer).First()
+                If vwr.Document Is Nothing Then Return False
+                str帳票 = String.Join(ControlChars.Lf, vwr.Document.Pages.Select(Function(p) p.GetText()))
+                frm.Close()
+                Return True
+            End Function)
+
+        Assert.Empty(lstMsg)
+        sub山田の行を確かめる(str帳票)
+    End Sub
+
+    <Fact>
+    Public Sub F6即印字でプリンターへ送りメッセージ25()
+        Dim dtm開始 As Date = Now.AddSeconds(-1)
+        Dim str表示 As String = Nothing
+        fncプログラム実行(
+            Sub(frm)
+                sub基準日(frm)
+                frm.CntFP.cntFkey_Down_Chk(6)
+                str表示 = frm.CntFP.mcntFPstrMsg
+            End Sub)
+
+        Assert.Equal("印刷が完了しました。", str表示)
+        Dim fil印刷 As FileInfo = New DirectoryInfo(Path.GetTempPath()).GetFiles("RptSK2130_Out_*.txt").
+            Where(Function(f) f.LastWriteTime >= dtm開始).OrderBy(Function(f) f.LastWriteTime).Last()
+        sub山田の行を確かめる(File.ReadAllText(fil印刷.FullName))
+    End Sub
+
+    <Fact>
+    Public Sub F7ＰＤＦで名前を聞いてＰＤＦを書きメッセージ29()
+        Dim strPDF As String = Path.Combine(Path.GetTempPath(), "sk2130テスト", "帳票.PDF")
+        Directory.CreateDirectory(Path.GetDirectoryName(strPDF))
+        File.Delete(strPDF)
+        Dim str表示 As String = Nothing
+        fncプログラム実行(
+            Sub(frm)
+                sub基準日(frm)
+                frm.CntFP.cntFkey_Down_Chk(7)
+                str表示 = frm.CntFP.mcntFPstrMsg
+            End Sub,
+            Function(frm) fnc保存ダイアログ応答(frm, strPDF))
+
+        Assert.Equal("ＰＤＦ作成が完了しました。", str表示)
+        Dim prc As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & strPDF & """ -") With
+                                           {.UseShellExecute = False, .RedirectStandardOutput = True,
+                                            .StandardOutputEncoding = Text.Encoding.UTF8})
+        Dim strText As String = prc.StandardOutput.ReadToEnd()
+        prc.WaitForExit()
+        sub山田の行を確かめる(strText)
+    End Sub
+
+End Class

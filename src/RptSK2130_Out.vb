@@ -154,6 +154,16 @@ Public Class RptSK2130_Out
 
         Dim lngCol As Integer = 0
 
+        ' VB compares an empty string as equal to Nothing, so a blank store code in the footer
+        ' selects 99999. Otherwise the header label must hold an integer string or CInt throws.
+        ' Both controls are read here, before this row's store fields are assigned below.
+        ' mintTenpo is used only by the group footer lookups.
+        If Me.txtTENPO_CD.Text = Nothing Then
+            mintTenpo = 99999
+        Else
+            mintTenpo = CInt(lblH_TENPO_CD.Text)
+        End If
+
         ' EOF ends the detail stream once rows 0 to mintDitailMax - 1 have been served. An empty
         ' gdtbMain ends on the first call.
         If mintI > mintDitailMax - 1 Then
@@ -164,16 +174,6 @@ Public Class RptSK2130_Out
         Row_Main = gdtbMain.Rows(mintI)
 
         Me.Fields("TENPO_KEY").Value = Format(Row_Main.Item("TENPO"), "####0")
-
-        ' VB compares an empty string as equal to Nothing, so a blank store code in the footer
-        ' selects 99999. Otherwise the header label must hold an integer string or CInt throws.
-        ' Both controls are read here, before this row's store fields are assigned below.
-        ' mintTenpo is used only by the group footer lookups.
-        If Me.txtTENPO_CD.Text = Nothing Then
-            mintTenpo = 99999
-        Else
-            mintTenpo = CInt(lblH_TENPO_CD.Text)
-        End If
 
         ' TENPO 99999 is the all-store total row. It prints 店舗合計 with a blank code instead of
         ' looking up a store name.

@@ -153,7 +153,7 @@ Partial Public Class mFrmSK2130
 
     ''' <summary>
     ''' Builds the single column-title row: four key columns, then member, non-member and total
-    ''' blocks for day, week and month, 57 labels in all. Each label ends with a comma, so the
+    ''' blocks for day, week and month, 58 labels in all. Each label ends with a comma, so the
     ''' row ends with one too.
     ''' </summary>
     Private Function fncCSV_Write_Title() As Boolean
@@ -165,7 +165,7 @@ Partial Public Class mFrmSK2130
         '------------------------------------------------------------
         Dim w_TITLE_LINE As String = String.Empty
         w_TITLE_LINE = "店舗,店舗名称,担当者,担当者名称,"
-        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上客数,"
         ' The From date text has its slashes removed, so day labels hold the text without
         ' separators. Week and month labels join the start and end values with a hyphen.
         w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上点数,"
@@ -181,14 +181,14 @@ Partial Public Class mFrmSK2130
         w_TITLE_LINE = w_TITLE_LINE & "会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿構成比,"
         w_TITLE_LINE = w_TITLE_LINE & "会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿前年比,"
 
-        w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上客数,"
         w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上点数,"
         w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿ｾｯﾄ率,"
         w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上金額,"
         w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿構成比,"
         w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿前年比,"
 
-        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上客数,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上点数,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿ｾｯﾄ率,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上金額,"
@@ -202,14 +202,15 @@ Partial Public Class mFrmSK2130
         w_TITLE_LINE = w_TITLE_LINE & "非会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿構成比,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿前年比,"
 
-        w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上客数,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上点数,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿ｾｯﾄ率,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上金額,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿構成比,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿前年比,"
 
-        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上点数,"
         w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿ｾｯﾄ率,"
         w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上金額,"
         w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿構成比,"
@@ -222,7 +223,7 @@ Partial Public Class mFrmSK2130
         w_TITLE_LINE = w_TITLE_LINE & "週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿構成比,"
         w_TITLE_LINE = w_TITLE_LINE & "週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿前年比,"
 
-        w_TITLE_LINE = w_TITLE_LINE & "月売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上客数,"
         w_TITLE_LINE = w_TITLE_LINE & "月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上点数,"
         w_TITLE_LINE = w_TITLE_LINE & "月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿ｾｯﾄ率,"
         w_TITLE_LINE = w_TITLE_LINE & "月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿売上金額,"

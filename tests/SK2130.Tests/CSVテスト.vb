@@ -47,7 +47,14 @@ Public Class CSVテスト
 
         Dim str行() As String = File.ReadAllLines(strCSV, Text.Encoding.GetEncoding("Shift_JIS"))
         Assert.Equal("担当者会員非会員売上一覧(SK2130)", str行(0))
-        Assert.Equal(57, str行(1).TrimEnd(","c).Split(","c).Length)
+        ' タイトルは値と同じ 58 列。客数の見出しは各ブロックの期間（日・週・月）
+        Dim strタイトル() As String = str行(1).TrimEnd(","c).Split(","c)
+        Assert.Equal(str行(2).TrimEnd(","c).Split(","c).Length, strタイトル.Length)
+        Assert.Equal({"会員日売上＿20250611＿売上客数", "会員週売上＿20250609-20250615＿売上客数", "会員月売上＿20250601-20250630＿売上客数",
+                      "非会員日売上＿20250611＿売上客数", "非会員月売上＿20250601-20250630＿売上客数", "月売上＿20250601-20250630＿売上客数"},
+                     {strタイトル(4), strタイトル(10), strタイトル(16), strタイトル(22), strタイトル(34), strタイトル(52)})
+        Assert.Equal({"日売上＿20250611＿売上客数", "日売上＿20250611＿売上点数", "日売上＿20250611＿ｾｯﾄ率", "日売上＿20250611＿売上金額", "日売上＿20250611＿構成比", "日売上＿20250611＿前年比"},
+                     strタイトル.Skip(40).Take(6))
         Assert.Equal({"1,本店,101,", "1,本店,102,", "2,駅前店,201,", ",店舗合計,101,", ",店舗合計,102,", ",店舗合計,201,"},
                      str行.Skip(2).Select(Function(l) l.Substring(0, l.IndexOf(","c, l.IndexOf(","c, l.IndexOf(","c) + 1) + 1) + 1)))
         ' 山田（店舗1）：会員 日・週・月、非会員 日・週・月、合計 日・週・月（客数,点数,ｾｯﾄ率,金額,構成比,前年比）

@@ -45,21 +45,40 @@ Public Class 帳票テスト
         sub山田の行を確かめる(str帳票)
     End Sub
 
-    <Fact>
-    Public Sub F6即印字でプリンターへ送りメッセージ25()
+    ''' <summary>基準日を入れ（bln店舗合計 False は店舗合計を外して）F6 を押す。パネルのメッセージと印刷されたページを返す</summary>
+    Private Shared Function fncF6(ByVal bln店舗合計 As Boolean, ByRef str表示 As String) As String
         Dim dtm開始 As Date = Now.AddSeconds(-1)
-        Dim str表示 As String = Nothing
+        Dim strMsg As String = Nothing
         fncプログラム実行(
             Sub(frm)
                 sub基準日(frm)
+                frm.chk1_2.Checked = bln店舗合計
                 frm.CntFP.cntFkey_Down_Chk(6)
-                str表示 = frm.CntFP.mcntFPstrMsg
+                strMsg = frm.CntFP.mcntFPstrMsg
             End Sub)
-
-        Assert.Equal("印刷が完了しました。", str表示)
+        str表示 = strMsg
         Dim fil印刷 As FileInfo = New DirectoryInfo(Path.GetTempPath()).GetFiles("RptSK2130_Out_*.txt").
             Where(Function(f) f.LastWriteTime >= dtm開始).OrderBy(Function(f) f.LastWriteTime).Last()
-        sub山田の行を確かめる(File.ReadAllText(fil印刷.FullName))
+        Return File.ReadAllText(fil印刷.FullName)
+    End Function
+
+    <Fact>
+    Public Sub F6即印字でプリンターへ送りメッセージ25()
+        Dim str表示 As String = Nothing
+        Dim str帳票 As String = fncF6(True, str表示)
+
+        Assert.Equal("印刷が完了しました。", str表示)
+        sub山田の行を確かめる(str帳票)
+    End Sub
+
+    ''' <summary>最後のグループ（駅前店）が担当者一人でも、店舗計のｾｯﾄ率・構成比はその店舗のもの</summary>
+    <Fact>
+    Public Sub 最後の店舗が担当者一人でも店舗計は自店の比率()
+        Dim str帳票() As String = fncF6(False, Nothing).Split(ControlChars.Lf)
+        Dim int行 As Integer = Array.FindIndex(str帳票, Function(l) l.Contains("駅前店") AndAlso l.Contains("合計"))
+
+        Assert.Matches("合計(\s+3\s+6\s+2\.0\s+7,000\s+100\.00%\s+0\s+0\.00%){3}", str帳票(int行))
+        Assert.Matches("非会員(\s+3\s+6\s+2\.0\s+7,000\s+100\.00%\s+0\s+0\.00%){3}", str帳票(int行 + 2))
     End Sub
 
     <Fact>

@@ -93,7 +93,7 @@ Public Class FrmSK2130_設定
         ' Control　に FunctionKey が押されたことを通知
         Select Case e
             Case F終了  'F1:終了
-                Me.Close()
+                Me.DialogResult = DialogResult.Cancel
             ' F3 and F12 are enabled on the panel but fall through with no action.
             Case F中止  'F3:中止
             Case F実行  'F12:実行
@@ -113,7 +113,7 @@ Public Class FrmSK2130_設定
         ' settings. Any mismatch closes the form before anything else runs.
         If gobjPassWord.mintPassWord <> gintIniSuperPassWord Then
             MsgBox("パスワードが違います。処理を終了します。")
-            Me.Close()
+            Me.DialogResult = DialogResult.Cancel
             Exit Sub
         End If
 

@@ -41,7 +41,8 @@ Public Class mFrmPassWord
         Else
             mintPassWord = 0
         End If
-        Me.Close()
+        ' Close は範囲画面がアクティブなままだと Mono で捨てられるので、DialogResult で閉じる
+        Me.DialogResult = DialogResult.OK
     End Sub
 
 End Class

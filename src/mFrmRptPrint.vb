@@ -32,10 +32,11 @@ Public Class mFrmRptPrint
             Case 2  '印刷
                 rptOut.Document.Print()
                 ' Shown の中で直接閉じると Mono では次の ShowDialog で Shown が起きないので、閉じるのは後回し
-                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+                ' （Close は範囲画面がアクティブなままだと Mono で捨てられるので、DialogResult で閉じる）
+                Me.BeginInvoke(New MethodInvoker(Sub() Me.DialogResult = DialogResult.OK))
             Case 3  'PDF作成
                 rptOut.Document.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
-                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+                Me.BeginInvoke(New MethodInvoker(Sub() Me.DialogResult = DialogResult.OK))
         End Select
 
     End Sub
@@ -44,7 +45,7 @@ Public Class mFrmRptPrint
     ''' Esc でプレビューを閉じる。
     ''' </summary>
     Private Sub mFrmRptPrint_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
-        If e.KeyCode = Keys.Escape Then Me.Close()
+        If e.KeyCode = Keys.Escape Then Me.DialogResult = DialogResult.Cancel
     End Sub
 
 End Class

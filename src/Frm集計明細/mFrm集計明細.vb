@@ -79,7 +79,8 @@ Namespace Global.Frm集計明細
                 Call sub集計実行()
             Finally
                 ' Shown の中で直接閉じると、Mono では次の ShowDialog で Shown が起きない。閉じるのは後回しにする。
-                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+                ' Close は範囲画面がアクティブなままだと Mono で捨てられるので、DialogResult で閉じる。
+                Me.BeginInvoke(New MethodInvoker(Sub() Me.DialogResult = DialogResult.OK))
             End Try
         End Sub
 

@@ -189,7 +189,7 @@ Public Module mdlテスト共通
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
             If frm.GetType.Name = "MessageBoxForm" AndAlso frm.Visible Then
                 lstMsg.Add(CStr(frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
-                frm.Close()
+                frm.Controls.OfType(Of Button).First().PerformClick()   '利用者のように ＯＫ を押す
                 Exit Sub
             End If
         Next
@@ -205,6 +205,30 @@ Public Module mdlテスト共通
                 Exit Sub
             End If
         Next
+    End Sub
+
+    '-------------------------------------------------------------------------
+    ' X のキーボードフォーカス
+    '-------------------------------------------------------------------------
+    Private Declare Function XOpenDisplay Lib "libX11" (ByVal ptrName As IntPtr) As IntPtr
+    Private Declare Function XSetInputFocus Lib "libX11" (ByVal ptrDisplay As IntPtr, ByVal ptrWindow As IntPtr, ByVal intRevert As Integer, ByVal ptrTime As IntPtr) As Integer
+    Private Declare Function XSync Lib "libX11" (ByVal ptrDisplay As IntPtr, ByVal intDiscard As Integer) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11" (ByVal ptrDisplay As IntPtr) As Integer
+
+    ''' <summary>
+    ''' ウィンドウマネージャー（xdotool windowfocus）のように画面へ X のキーボードフォーカスを与え、
+    ''' その画面がアクティブになるまで待つ
+    ''' </summary>
+    Public Sub subXフォーカス(ByVal frm As Form)
+        Dim ptrDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
+        XSetInputFocus(ptrDisplay, frm.Handle, 2, IntPtr.Zero)      '2: RevertToParent、0: CurrentTime
+        XSync(ptrDisplay, 0)
+        XCloseDisplay(ptrDisplay)
+        Dim dtm期限 As Date = Now.AddSeconds(5)
+        Do Until Form.ActiveForm Is frm OrElse Now > dtm期限
+            Application.DoEvents()
+        Loop
+        Assert.Same(frm, Form.ActiveForm)
     End Sub
 
     ''' <summary>保存ダイアログにファイル名を入れて保存を押す（Nothing はキャンセル）。保存ダイアログでなければ False</summary>

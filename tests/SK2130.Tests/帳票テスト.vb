@@ -30,6 +30,7 @@ Public Class 帳票テスト
         Dim lstMsg As List(Of String) = fncプログラム実行(
             Sub(frm)
                 sub基準日(frm)
+                subXフォーカス(frm)
                 frm.CntFP.cntFkey_Down_Chk(5)
             End Sub,
             Function(frm)
@@ -37,7 +38,9 @@ Public Class 帳票テスト
                 Dim vwr As DataDynamics.ActiveReports.ReportViewer = frm.Controls.OfType(Of DataDynamics.ActiveReports.ReportViewer).First()
                 If vwr.Document Is Nothing Then Return False
                 str帳票 = String.Join(ControlChars.Lf, vwr.Document.Pages.Select(Function(p) p.GetText()))
-                frm.Close()
+                ' 利用者のように Esc で閉じる
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(frm, New Object() {New KeyEventArgs(Keys.Escape)})
                 Return True
             End Function)
 

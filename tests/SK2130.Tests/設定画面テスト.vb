@@ -28,11 +28,17 @@ Public Class 設定画面テスト
                End Function
     End Function
 
+    ''' <summary>ウィンドウマネージャーのように範囲画面にキーボードフォーカスを与えてから Shift+F5 を押す</summary>
+    Private Shared Sub sub設定(ByVal frm As Frmプリント範囲.mFrmプリント範囲)
+        subXフォーカス(frm)
+        frm.CntFP.cntFkey_Down_Chk(17)
+    End Sub
+
     <Fact>
     Public Sub 正しいパスワードで設定画面が開きF1で閉じる()
         Dim lst見出し As New List(Of String)
 
-        Dim lstMsg As List(Of String) = fncプログラム実行(Sub(frm) frm.CntFP.cntFkey_Down_Chk(17), fnc応答("1234", lst見出し))
+        Dim lstMsg As List(Of String) = fncプログラム実行(Sub(frm) sub設定(frm), fnc応答("1234", lst見出し))
 
         Assert.Equal({"担当者別売上一覧表 設定"}, lst見出し)
         Assert.Empty(lstMsg)
@@ -42,7 +48,7 @@ Public Class 設定画面テスト
     Public Sub 違うパスワードではメッセージを出して閉じる()
         Dim lst見出し As New List(Of String)
 
-        Dim lstMsg As List(Of String) = fncプログラム実行(Sub(frm) frm.CntFP.cntFkey_Down_Chk(17), fnc応答("9999", lst見出し))
+        Dim lstMsg As List(Of String) = fncプログラム実行(Sub(frm) sub設定(frm), fnc応答("9999", lst見出し))
 
         Assert.Equal({"パスワードが違います。処理を終了します。"}, lstMsg)
         Assert.Empty(lst見出し)

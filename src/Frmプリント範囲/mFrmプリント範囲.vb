@@ -615,9 +615,14 @@ Namespace Global.Frmプリント範囲
                 .sub一覧表示()
             End With
             Call sub店舗選択数表示()
-            Call sub店舗選択表示()
-            ' 入力はこの画面のまま続ける
-            Me.Activate()
+            ' Mono では Shown がモーダルループの始まる前に来て、その時に出ている画面はループの間使用不可に
+            ' されるので、店舗選択画面はループが始まってから出す
+            Me.BeginInvoke(New MethodInvoker(
+                Sub()
+                    Call sub店舗選択表示()
+                    ' 入力はこの画面のまま続ける
+                    Call sub入力戻し()
+                End Sub))
         End Sub
 
         Private Sub sub店舗選択表示()
@@ -648,7 +653,7 @@ Namespace Global.Frmプリント範囲
             Call sub店舗選択表示()
         End Sub
 
-        Private Sub gFrm店舗選択_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles gFrm店舗選択.VisibleChanged
+        Private Sub gFrm店舗選択_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles gFrm店舗選択.VisibleChanged, gFrm店舗選択.選択変更
             Call sub店舗選択数表示()
         End Sub
 #End Region

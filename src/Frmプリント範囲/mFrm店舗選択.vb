@@ -16,6 +16,9 @@ Namespace Global.Frmプリント範囲
         Public mintTenpo_Max As Integer
         Public mudtTENPO_SET() As 店舗選択 = New 店舗選択() {}
 
+        ''' <summary>利用者が選択（blnTSEL）を変えた</summary>
+        Public Event 選択変更(ByVal sender As Object, ByVal e As EventArgs)
+
         Private WithEvents clbTenpo As New CheckedListBox
         Private WithEvents btn全選択 As New Button
         Private WithEvents btn全解除 As New Button
@@ -46,16 +49,20 @@ Namespace Global.Frmプリント範囲
         Public Sub sub一覧表示()
             Dim i As Integer
             mblnSet = True
+            ' 一覧は作り終えてから描く（Mono では行を足す度に描き、最後の行のチェックが描き直されない）
+            clbTenpo.BeginUpdate()
             clbTenpo.Items.Clear()
             For i = 0 To mintTenpo_Max - 1
                 clbTenpo.Items.Add(Format(mudtTENPO_SET(i).intCd, "00000") & " " & mudtTENPO_SET(i).strNm, mudtTENPO_SET(i).blnTSEL)
             Next
+            clbTenpo.EndUpdate()
             mblnSet = False
         End Sub
 
         Private Sub clbTenpo_ItemCheck(ByVal sender As Object, ByVal e As ItemCheckEventArgs) Handles clbTenpo.ItemCheck
             If mblnSet Then Exit Sub
             mudtTENPO_SET(e.Index).blnTSEL = (e.NewValue = CheckState.Checked)
+            RaiseEvent 選択変更(Me, EventArgs.Empty)
         End Sub
 
         Private Sub btn全選択_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn全選択.Click
@@ -72,6 +79,7 @@ Namespace Global.Frmプリント範囲
                 mudtTENPO_SET(i).blnTSEL = blnSel
             Next
             Call sub一覧表示()
+            RaiseEvent 選択変更(Me, EventArgs.Empty)
         End Sub
 
         Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click

@@ -206,16 +206,34 @@ Public Class 範囲画面テスト
                 str戻り = fnc画面の値(frm)
             End Sub)
 
-        Assert.Equal("10,20,2024/01/05,True,False,False,False,True,True,False,True", str変更)
+        Assert.Equal("10,20,2024/01/05,True,False,False,False,True,True,False,True,2 / 3 店舗選択,True,False,True", str変更)
         Assert.Equal(str初期, str戻り)
     End Sub
 
-    ''' <summary>範囲・日付・チェック・ラジオ・店舗選択を一行にまとめる</summary>
+    ''' <summary>範囲・日付・チェック・ラジオ・店舗選択（選択、選択数の表示、一覧に描かれたチェック）を一行にまとめる</summary>
     Private Function fnc画面の値(ByVal frm As Frmプリント範囲.mFrmプリント範囲) As String
         Return String.Join(",", {frm.txt担当者From.Text, frm.txt担当者To.Text, frm.txt日付From.Text,
                                  frm.chk1_1.Checked, frm.chk1_2.Checked, frm.chk2_1.Checked,
                                  frm.rbn1_1.Checked, frm.rbn1_3.Checked}) & "," &
-               String.Join(",", frm.gFrm店舗選択.mudtTENPO_SET.Select(Function(udt) udt.blnTSEL))
+               String.Join(",", frm.gFrm店舗選択.mudtTENPO_SET.Select(Function(udt) udt.blnTSEL)) & "," &
+               frm.Controls.OfType(Of Label).First(Function(lbl) lbl.Text.EndsWith("店舗選択")).Text & "," &
+               String.Join(",", fnc一覧の描画(frm.gFrm店舗選択.Controls.OfType(Of CheckedListBox).First()))
+    End Function
+
+    ''' <summary>画面に描かれた一覧の各行のチェック（行頭の升に暗い点があれば True）</summary>
+    Private Function fnc一覧の描画(ByVal clb As CheckedListBox) As IEnumerable(Of Boolean)
+        For i As Integer = 1 To 10        '溜まった描画を済ませる
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Next
+        Return Enumerable.Range(0, clb.Items.Count).Select(
+            Function(i)
+                Dim rct As Rectangle = clb.GetItemRectangle(i)
+                Using bmp As New Bitmap(rct.Height, rct.Height), g As Graphics = Graphics.FromImage(bmp)
+                    g.CopyFromScreen(clb.PointToScreen(rct.Location), Point.Empty, bmp.Size)
+                    Return Enumerable.Range(0, bmp.Width * bmp.Height).Any(Function(n) bmp.GetPixel(n Mod bmp.Width, n \ bmp.Width).GetBrightness() < 0.3)
+                End Using
+            End Function).ToList()
     End Function
 
     '-------------------------------------------------------------------------

@@ -483,7 +483,7 @@ Public Class RptSK2130_Out
             End If
         End If
 
-        If CDec(Row_Main.Item("KM_URKEI")) = 0 Or CDec(Row_Main.Item("KZM_URKEI")) = 0 Then
+        If CDec(Row_Main.Item("KM_URKEI")) <= 0 Or CDec(Row_Main.Item("KZM_URKEI")) <= 0 Then
             Me.Fields("KM_ZENNEN").Value = Format(0, "###0.00") & "%"
         Else
             Me.Fields("KM_ZENNEN").Value = Format(CDec(Row_Main.Item("KM_URKEI")) / CDec(Row_Main.Item("KZM_URKEI")) * 100, "###0.00") & "%"
@@ -606,7 +606,7 @@ Public Class RptSK2130_Out
                 Me.Fields("HM_KOUSEI").Value = Format(CDec(Row_Main.Item("HM_URKEI")) / CDec(mdecRow.Item("M_URKEI")) * 100, "###0.00") & "%"
             End If
         End If
-        If CDec(Row_Main.Item("HM_URKEI")) = 0 Or CDec(Row_Main.Item("HZM_URKEI")) = 0 Then
+        If CDec(Row_Main.Item("HM_URKEI")) <= 0 Or CDec(Row_Main.Item("HZM_URKEI")) <= 0 Then
             Me.Fields("HM_ZENNEN").Value = Format(0, "###0.00") & "%"
         Else
             Me.Fields("HM_ZENNEN").Value = Format(CDec(Row_Main.Item("HM_URKEI")) / CDec(Row_Main.Item("HZM_URKEI")) * 100, "###0.00") & "%"

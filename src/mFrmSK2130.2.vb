@@ -83,11 +83,10 @@ Partial Public Class mFrmSK2130
     ''' </summary>
     Private Sub subXml_to_項目Data()
 
-        gudt項目Data(0).mintHome = 14 '位置調整
-
         Dim strDataArray() As String = Split(mXml画面定義.Xmlタイトル, ",")
         '項目設定用データをセット処理
         Call sub各項目定義変換処理(strDataArray, 0)
+        gudt項目Data(0).mintHome = 14 '位置調整
 
 
         strDataArray = Split(mXml画面定義.Xml店舗, ",")

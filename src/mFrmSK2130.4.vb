@@ -432,7 +432,7 @@ Partial Public Class mFrmSK2130
         End If
 
         ''ZD_前年対比
-        If CDec(Row.Item("KM_URKEI")) = 0 Or CDec(Row.Item("KZM_URKEI")) = 0 Then
+        If CDec(Row.Item("KM_URKEI")) <= 0 Or CDec(Row.Item("KZM_URKEI")) <= 0 Then
             strData &= Format(0, "###0.00") & ","
         Else
             strData &= Format(CDec(Row.Item("KM_URKEI")) / CDec(Row.Item("KZM_URKEI")) * 100, "###0.00") & ","

@@ -142,9 +142,7 @@ Partial Public Class mFrmSK2130
                 Else
                     strData = strData & Format(((CDec(Row("HM_URKEI")) / CDec(DWrow.Item("M_URKEI"))) * 100), "###0.00") & ","      '売上構成比(%)
                 End If
-                ' Here only an exact zero in either month value gives 0.00; that is enough to keep
-                ' the division away from zero.
-                If (CDec(Row("HM_URKEI")) = 0 Or CDec(Row("HZM_URKEI")) = 0) Then
+                If (CDec(Row("HM_URKEI")) <= 0 Or CDec(Row("HZM_URKEI")) <= 0) Then
                     strData = strData & Format(0, "###0.00") & ","             '対前年比(%)
                 Else
                     strData = strData & Format(((CDec(Row("HM_URKEI")) / CDec(Row("HZM_URKEI"))) * 100), "###0.00") & ","      '対前年比(%)

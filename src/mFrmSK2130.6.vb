@@ -164,6 +164,7 @@ Partial Public Class mFrmSK2130
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 1  '画面プレビュー
                             FrmPrintV.ShowDialog()
+                            FrmPrintV.Dispose()
                             FrmPrintV = Nothing
                         End If
                     End If
@@ -191,6 +192,7 @@ Partial Public Class mFrmSK2130
                             ' that form is used. 1 is preview, 2 is print after preview, 3 is PDF.
                             gintPrintType = 2 '印刷プレビュー後印刷
                             FrmPrintV.ShowDialog()
+                            FrmPrintV.Dispose()
                             FrmPrintV = Nothing
 
                             With gobjCommDB
@@ -225,6 +227,7 @@ Partial Public Class mFrmSK2130
                             If intStn = 0 Then
                                 gintPrintType = 3  'PDF作成
                                 FrmPrintV.ShowDialog()
+                                FrmPrintV.Dispose()
                                 FrmPrintV = Nothing
                             End If
                         Else

@@ -20,7 +20,6 @@ Partial Public Class mFrmSK2130
     ''' </summary>
     Function fncCSV_Write_Item() As Boolean
 
-        Dim intColumns As Integer = gdtbMain.Columns.Count
         Dim Row As DataRow
         Dim RowKyaku As DataRow
         Dim dblKisyu_KYAKU As Decimal

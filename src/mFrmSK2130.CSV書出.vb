@@ -8,20 +8,15 @@ Partial Public Class mFrmSK2130
     Private Sub subＣＳＶ書出処理()
 
         'パブリック変数心配
-        Dim strFileName As String
         Dim intIniCSV_WRITE_Status As Integer
-        Dim objCommDB As clsCommDB.mclsCommDB = gobjCommDB
 
 
-        'ä¸­æ­¢ãƒ¡ãƒƒã‚»ãƒ¼ã‚¸è¡¨ç¤º
-        If objCommDB.FncGET_MSG(26, 26) Then
+        '中止メッセージ表示
+        If gobjCommDB.FncGET_MSG(26, 26) Then
             ' The message text is replaced only when the lookup succeeds. Otherwise the
             ' display below shows whatever message was already set.
-            gFrmプリント範囲.CntFP.mcntFPstrMsg = objCommDB.mstrMsg_1
+            gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
         End If
-        ' Clearing the local reference leaves gobjCommDB itself in place, and the following
-        ' steps still use it.
-        objCommDB = Nothing
         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
         'CSVファイル書出し項目設定
@@ -44,7 +39,6 @@ Partial Public Class mFrmSK2130
         gobjCommDB.pfcCSV_Write_Main()
 
         'CSVファイル書出し戻り値取得
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         ' The status must be read after pfcCSV_Write_Main returns, since it is set by that
         ' call.
         intIniCSV_WRITE_Status = gobjCommDB.mintCSV_Write_Status
@@ -63,11 +57,9 @@ Partial Public Class mFrmSK2130
                     If fncCSV_Write_Item() Then
 
                         'データＣＳＶファイル書出完了ˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇˇ
-                        objCommDB = gobjCommDB
-                        If objCommDB.FncGET_MSG(27, 27) Then
-                            gFrmプリント範囲.CntFP.mcntFPstrMsg = objCommDB.mstrMsg_1
+                        If gobjCommDB.FncGET_MSG(27, 27) Then
+                            gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
                         End If
-                        objCommDB = Nothing
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                         '直近CSVファイル名設定
                         gstrIniCSV_WRITE_PATHLast = gobjCommDB.mstrCSV_Write_Path
@@ -81,12 +73,10 @@ Partial Public Class mFrmSK2130
                 '--------------------------------------------
             Case 1
                 'ファイル名称未入力メッセージ
-                objCommDB = gobjCommDB
-                If objCommDB.FncGET_MSG(21, 21) Then
-                    gFrmプリント範囲.CntFP.mcntFPstrMsg = objCommDB.mstrMsg_1
+                If gobjCommDB.FncGET_MSG(21, 21) Then
+                    gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
-                objCommDB = Nothing
 
                 '--------------------------------------------
                 ' 2:キャンセル
@@ -94,24 +84,20 @@ Partial Public Class mFrmSK2130
             Case 2
 
                 'ファイル書込みキャンセルメッセージ
-                objCommDB = gobjCommDB
-                If objCommDB.FncGET_MSG(22, 22) Then
-                    gFrmプリント範囲.CntFP.mcntFPstrMsg = objCommDB.mstrMsg_1
+                If gobjCommDB.FncGET_MSG(22, 22) Then
+                    gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
-                objCommDB = Nothing
 
                 '--------------------------------------------
                 ' 上記以外
                 '--------------------------------------------
             Case Else
                 '任意のエラーコード指定ファイル名前変更エラーメッセージ
-                objCommDB = gobjCommDB
-                If objCommDB.FncGET_MSG(20, 20) Then
-                    gFrmプリント範囲.CntFP.mcntFPstrMsg = objCommDB.mstrMsg_1
+                If gobjCommDB.FncGET_MSG(20, 20) Then
+                    gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
-                objCommDB = Nothing
 
         End Select
 
@@ -139,11 +125,9 @@ Partial Public Class mFrmSK2130
         Else
             ' A failed heading write shows message 20 in a message box rather than in the
             ' status area.
-            Dim objCommDB As clsCommDB.mclsCommDB = gobjCommDB
-            If objCommDB.FncGET_MSG(20, 20) Then
-                MsgBox(objCommDB.mstrMsg_1)
+            If gobjCommDB.FncGET_MSG(20, 20) Then
+                MsgBox(gobjCommDB.mstrMsg_1)
             End If
-            objCommDB = Nothing
             w_FncRtn = False
         End If
 
@@ -165,14 +149,14 @@ Partial Public Class mFrmSK2130
         '------------------------------------------------------------
         Dim w_TITLE_LINE As String = String.Empty
         w_TITLE_LINE = "店舗,店舗名称,担当者,担当者名称,"
-        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上客数,"
         ' The From date text has its slashes removed, so day labels hold the text without
         ' separators. Week and month labels join the start and end values with a hyphen.
-        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上点数,"
-        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿ｾｯﾄ率,"
-        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上金額,"
-        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿構成比,"
-        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿前年比,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上点数,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿ｾｯﾄ率,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上金額,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿構成比,"
+        w_TITLE_LINE = w_TITLE_LINE & "会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿前年比,"
 
         w_TITLE_LINE = w_TITLE_LINE & "会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
         w_TITLE_LINE = w_TITLE_LINE & "会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上点数,"
@@ -188,12 +172,12 @@ Partial Public Class mFrmSK2130
         w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿構成比,"
         w_TITLE_LINE = w_TITLE_LINE & "会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿前年比,"
 
-        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上客数,"
-        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上点数,"
-        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿ｾｯﾄ率,"
-        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上金額,"
-        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿構成比,"
-        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿前年比,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上点数,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿ｾｯﾄ率,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上金額,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿構成比,"
+        w_TITLE_LINE = w_TITLE_LINE & "非会員日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿前年比,"
 
         w_TITLE_LINE = w_TITLE_LINE & "非会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上点数,"
@@ -209,12 +193,12 @@ Partial Public Class mFrmSK2130
         w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿構成比,"
         w_TITLE_LINE = w_TITLE_LINE & "非会員月売上＿" & gobj日付管理.mintStart月日付 & "-" & gobj日付管理.mintEnd月日付 & "＿前年比,"
 
-        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上客数,"
-        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上点数,"
-        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿ｾｯﾄ率,"
-        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿売上金額,"
-        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿構成比,"
-        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "") & "＿前年比,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上客数,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上点数,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿ｾｯﾄ率,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿売上金額,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿構成比,"
+        w_TITLE_LINE = w_TITLE_LINE & "日売上＿" & Replace(gFrmプリント範囲.txt日付From.Text, "/", "") & "＿前年比,"
 
         w_TITLE_LINE = w_TITLE_LINE & "週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上客数,"
         w_TITLE_LINE = w_TITLE_LINE & "週売上＿" & gobj日付管理.mintStart週日付 & "-" & gobj日付管理.mintEnd週日付 & "＿売上点数,"
@@ -240,11 +224,9 @@ Partial Public Class mFrmSK2130
         Else
             ' On failure, message 20 appears in a message box and False makes the caller skip
             ' the item rows.
-            Dim objCommDB As clsCommDB.mclsCommDB = gobjCommDB
-            If objCommDB.FncGET_MSG(20, 20) Then
-                MsgBox(objCommDB.mstrMsg_1)
+            If gobjCommDB.FncGET_MSG(20, 20) Then
+                MsgBox(gobjCommDB.mstrMsg_1)
             End If
-            objCommDB = Nothing
             w_FncRtn = False
 
         End If

@@ -566,11 +566,9 @@ Partial Public Class mFrmSK2130
                 subXml_to_項目Data()
 
             Catch ex As Exception
-                Dim pobjErrReport As clsCommDB.mclsCommDB = gobjCommDB
-                If pobjErrReport.FncGET_MSG(90, 90) = True Then
-                    MsgBox(pobjErrReport.mstrMsg_1)
+                If gobjCommDB.FncGET_MSG(90, 90) = True Then
+                    MsgBox(gobjCommDB.mstrMsg_1)
                 End If
-                pobjErrReport = Nothing
                 '閉じる
                 sr.Close()
                 mbln画面定義Err = True

@@ -232,11 +232,10 @@ Partial Public Class mFrmSK2130
     End Sub
 
     ''' <summary>
-    ''' Copies fields 1 to 30 into mstrHeaderNm1 to mstrHeaderNm30 of slot intI unchanged, padding
+    ''' Copies fields 1 to 30 into mstrHeaderNm1 to mstrHeaderNm30 of slot i unchanged, padding
     ''' spaces included. Field 0 and anything past index 30 are ignored.
     ''' </summary>
-    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer = intI
+    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal i As Integer)
 
         gudt帳票ヘッダー項目Data(i).mstrHeaderNm1 = strData(1)
         gudt帳票ヘッダー項目Data(i).mstrHeaderNm2 = strData(2)
@@ -275,8 +274,7 @@ Partial Public Class mFrmSK2130
     ''' Reads indexes 1 to 30, so the row needs at least 31 elements. Flags go through CBool, where
     ''' "1" gives True and "0" gives False. Text that is neither a number nor True or False throws.
     ''' </summary>
-    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer = intI
+    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal i As Integer)
 
         gudtチェックボックス項目Data(i).mintFlag = CInt(strData(1))
         gudtチェックボックス項目Data(i).mstrGbxNm = strData(2)
@@ -321,8 +319,7 @@ Partial Public Class mFrmSK2130
     ''' Uses the same 31-field layout as the check box rows and stores the result in
     ''' gudtラジオボックス項目Data.
     ''' </summary>
-    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer = intI
+    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal i As Integer)
 
         gudtラジオボックス項目Data(i).mintFlag = CInt(strData(1))
         gudtラジオボックス項目Data(i).mstrGbxNm = strData(2)
@@ -368,8 +365,7 @@ Partial Public Class mFrmSK2130
     ''' and Memo2 keep their padding spaces. The numeric columns are converted, which drops leading
     ''' zeros.
     ''' </summary>
-    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer = intI
+    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal i As Integer)
 
         gudt項目Data(i).mstrName = strData(1)
 

@@ -379,9 +379,7 @@ Partial Public Class mFrmSK2130
     Private Sub subdtbData_To_dtbMain_Syori(ByVal Type As Integer)
         Dim intROWSU As Integer
         Dim intLOOP As Integer
-        Dim gFrm集計明細 As Frm集計明細.mFrm集計明細
 
-        gFrm集計明細 = ModSK2130_Main.gFrm集計明細
         Select Case Type
             Case 1
                 ' Every branch reads gudtOutTable_1 and only the type passed on differs, so that
@@ -432,7 +430,6 @@ Partial Public Class mFrmSK2130
                     subRowData_Syori(9, gFrm集計明細.gudtOutTable_1.Rows(intLOOP))
                 Next
         End Select
-        gFrm集計明細 = Nothing
     End Sub
 
     '-----------------------------------------------------------------------------------

@@ -7,7 +7,6 @@ Public Module ModSK2130_Main
     '　プログラム情報
     '-------------------------------------------------------------------------
     Public gstrPGMID As String = "SK2130"
-    Public gstrName As String
     Public gstrVER As String
     Public gHeaderTitle As String
     Public gstrAPL_PATH As String
@@ -172,8 +171,8 @@ Public Module ModSK2130_Main
     End Function
 
     ''' <summary>会員チェック（0:非会員）</summary>
-    Public Function gFncKMF_Check(ByVal objKayku As Object) As Long
-        Return gobjKmf.fncKMF_Check(objKayku)
+    Public Function gFncKMF_Check(ByVal objKyaku As Object) As Long
+        Return gobjKmf.fncKMF_Check(objKyaku)
     End Function
 
 End Module

@@ -17,7 +17,7 @@ Public Class RptSK2130_Out
     ''' Zebra counter. DataInitialize and each store footer set it back to 0, so every store starts
     ''' with a WhiteSmoke row.
     ''' </summary>
-    Dim i As Integer = 1                                               '印字フラグ
+    Dim mintゼブラ As Integer = 1                                        '印字フラグ
     Dim mintGyo As Integer                                             'メイン行数
     Dim mintDataMax As Integer                                         'データ行数
     ''' <summary>
@@ -30,7 +30,7 @@ Public Class RptSK2130_Out
     Dim mintPage As Integer                                            'テーブルページ数
     Dim mbln1LinePrint As Boolean                                      '1行印字判断フラグ
     Dim mintTenpo As Integer                                           '店舗コード
-    Private Sub RptSK2121_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
+    Private Sub RptSK2130_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
 
 
         '検索条件ソート用処理
@@ -123,7 +123,7 @@ Public Class RptSK2130_Out
         Me.Fields.Add("TM_KYAKU")
 
         '印字条件
-        i = 0
+        mintゼブラ = 0
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -144,15 +144,12 @@ Public Class RptSK2130_Out
     '''*****************************************************************************************
     '''　機能：フェッチイベント
     '''*****************************************************************************************
-    Private Sub RptSK2121_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
+    Private Sub RptSK2130_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
 
-        Dim lngFields As Integer = gdtbMain.Columns.Count
-        Dim lngIndex As Object(), lngKey As Object()
-        Dim Row_Main As DataRow, Row As DataRow
+        Dim lngIndex As Object()
+        Dim Row_Main As DataRow
 
-        ReDim lngIndex(0), lngKey(1)
-
-        Dim lngCol As Integer = 0
+        ReDim lngIndex(0)
 
         ' VB compares an empty string as equal to Nothing, so a blank store code in the footer
         ' selects 99999. Otherwise the header label must hold an integer string or CInt throws.
@@ -624,12 +621,12 @@ Public Class RptSK2130_Out
 
 
         ' ゼブラモード
-        If Me.i Mod 2 = 0 Then
+        If Me.mintゼブラ Mod 2 = 0 Then
             Me.Detail.BackColor = Color.WhiteSmoke
         Else
             Me.Detail.BackColor = Color.White
         End If
-        Me.i = Me.i + 1
+        Me.mintゼブラ = Me.mintゼブラ + 1
     End Sub
     ''' <summary>
     ''' Header captions come from entry 1 of gudt帳票ヘッダー項目Data. The fixed captions at the end
@@ -771,9 +768,7 @@ Public Class RptSK2130_Out
         If mdecRow Is Nothing Then
             decKyaku = 0
         Else
-            ' DataRow looks up column names without regard to case when the name is unambiguous,
-            ' so "m_KYAKU" reaches the M_KYAKU column.
-            decKyaku = mdecRow.Item("m_KYAKU")
+            decKyaku = mdecRow.Item("M_KYAKU")
         End If
 
         If CDec(Me.txtTENPO_M_KOSU.Text) = 0 Or decKyaku = 0 Then
@@ -801,7 +796,7 @@ Public Class RptSK2130_Out
         End If
 
         ' Restarts the zebra counter so that the next store's first detail row is shaded.
-        i = 0
+        mintゼブラ = 0
     End Sub
     ''' <summary>
     ''' Member subtotals in the store footer. Every test on the current amount uses &lt;= 0. The
@@ -1021,7 +1016,7 @@ Public Class RptSK2130_Out
         Dim intJ As Integer
         Dim strSort As String = " POSY "
 
-        Call subdtbTilet_New_Set(dtbTitle)
+        Call subdtbTitle_New_Set(dtbTitle)
         intJ = -1
         Call Sub検索条件格納(dtbTitle, intJ)
 
@@ -1065,19 +1060,19 @@ Public Class RptSK2130_Out
     ''' Clear removes rows only, so the table passed in must not already have these columns, or
     ''' Columns.Add throws on the duplicate name.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         dtbtitle.Clear()
         dtbtitle.Columns.Add("NAME", GetType(String))
         dtbtitle.Columns.Add("POSY", GetType(Integer))
         dtbtitle.Columns.Add("FROM", GetType(String))
-        dtbtitle.Columns.Add("To", GetType(String))
+        dtbtitle.Columns.Add("TO", GetType(String))
         dtbtitle.Columns.Add("TOFLAG", GetType(Integer))
 
         dtbtitle.Columns("NAME").DefaultValue = ""
         dtbtitle.Columns("POSY").DefaultValue = 0
         dtbtitle.Columns("FROM").DefaultValue = ""
-        dtbtitle.Columns("To").DefaultValue = ""
+        dtbtitle.Columns("TO").DefaultValue = ""
         dtbtitle.Columns("TOFLAG").DefaultValue = 0
 
     End Sub
@@ -1105,8 +1100,6 @@ Public Class RptSK2130_Out
                             dtrRow("NAME") = Replace(.mstrName, "*", "")
                             dtrRow("FROM") = gFrmプリント範囲.txt店舗From.Text
                             If gintIni処理店舗 = 99999 Then
-                                ' The column was created as "To". Name lookup ignores case when no
-                                ' other column differs only by case, so "TO" finds it.
                                 dtrRow("TO") = gFrmプリント範囲.txt店舗To.Text
                                 dtrRow("TOFLAG") = .mintToTxtFlag
                             End If

@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Data.OracleClient
 Imports clsCommDB
 
-Imports ActiveReports
+Imports DataDynamics.ActiveReports
 
 
 Imports SK2130.ModSK2130_Main

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On 
 
 Imports System.Data
-Imports ActiveReports
+Imports DataDynamics.ActiveReports
 
 Partial Public Class mFrmSK2130
 	Inherits System.Windows.Forms.Form
@@ -22,7 +22,7 @@ Partial Public Class mFrmSK2130
         Dim w_dtrRow As DataRow
         ' Default order when no sort radio button is checked; the Select Case below only
         ' overwrites it.
-        Dim w_strWhere As String = "TENPO , TANTO "
+        Dim w_strSort As String = "TENPO , TANTO "
         Dim w_strTenpo As String = ""
         Dim w_tenpo As Integer
         Dim w_datefrom As Date
@@ -65,17 +65,17 @@ Partial Public Class mFrmSK2130
             Select Case True
                 Case .rbn1_1.Checked
                     gintRbn1_Type = 1
-                    w_strWhere = " TENPO , TANTO "
+                    w_strSort = " TENPO , TANTO "
 
                 Case .rbn1_2.Checked
                     gintRbn1_Type = 2
-                    w_strWhere = " TENPO , D_URKEI DESC "
+                    w_strSort = " TENPO , D_URKEI DESC "
                 Case .rbn1_3.Checked
                     gintRbn1_Type = 3
-                    w_strWhere = " TENPO , W_URKEI DESC "
+                    w_strSort = " TENPO , W_URKEI DESC "
                 Case .rbn1_4.Checked
                     gintRbn1_Type = 4
-                    w_strWhere = " TENPO , M_URKEI DESC "
+                    w_strSort = " TENPO , M_URKEI DESC "
             End Select
 
             '再印刷 保持
@@ -464,7 +464,7 @@ Partial Public Class mFrmSK2130
 
             ' For example, " TENPO , D_URKEI DESC " lists each store's staff from the highest
             ' daily sales down.
-            w_dtvSrc.Sort = w_strWhere
+            w_dtvSrc.Sort = w_strSort
 
             For Each w_drvSrc In w_dtvSrc
                 w_dtbTemp.ImportRow(w_drvSrc.Row)

@@ -222,8 +222,8 @@ Partial Public Class mFrmSK2130
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
                             '出力
-                            intStn = subPDFFile_Out()
-                            ' The print form opens for PDF only when subPDFFile_Out returns 0.
+                            intStn = fncPDFFile_Out()
+                            ' The print form opens for PDF only when fncPDFFile_Out returns 0.
                             If intStn = 0 Then
                                 gintPrintType = 3  'PDF作成
                                 FrmPrintV.ShowDialog()

@@ -1,4 +1,4 @@
-Imports ActiveReports
+Imports DataDynamics.ActiveReports
 
 Imports cntHaedPanel86
 Imports cntFkeyPanel86
@@ -213,12 +213,11 @@ Partial Public Class mFrmSK2130
 
     '**********************************************************************
     ' 処 理 名 ： PDF出力
-    ' 関 数 名 ： subPDFFile_Out
+    ' 関 数 名 ： fncPDFFile_Out
     ' 引    数 ： なし
     ' 備    考 ： なし
     '**********************************************************************
-    Private Function subPDFFile_Out() As Integer
-        Dim strWork As String                   'パス・ファイル名
+    Private Function fncPDFFile_Out() As Integer
         Dim intStatus As Integer                'データ取得ステータス
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -264,7 +263,7 @@ Partial Public Class mFrmSK2130
         End Select
 
         ' The raw write status is returned so that the caller can act on a cancel or failure.
-        subPDFFile_Out = intStatus
+        fncPDFFile_Out = intStatus
     End Function
 
 #End Region

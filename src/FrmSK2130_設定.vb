@@ -16,10 +16,6 @@ Public Class FrmSK2130_設定
     '      ｆｋｅｙｖａｌｕｅ設定
     '****************************************
     Const F終了 As Integer = 1
-    ''' <summary>
-    ''' These values must match the key-panel indexes set up in Shown (1, 3 and 12), because the key
-    ''' event compares against them.
-    ''' </summary>
     Const F中止 As Integer = 3
     Const F実行 As Integer = 12
 

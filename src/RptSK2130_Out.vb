@@ -385,8 +385,9 @@ Public Class RptSK2130_Out
             decKyaku = mdecRow.Item("KD_KYAKU")
         End If
 
-        ' The daily checks use <= 0, so negative daily counts or customer numbers print 0. The
-        ' weekly and monthly checks below test only = 0 and still divide when a value is negative.
+        ' The daily checks and the monthly ratio to last year use <= 0, so negative values print 0.
+        ' The other weekly and monthly checks below test only = 0 and still divide when a value is
+        ' negative.
         If CDec(Row_Main.Item("KD_KOSU")) <= 0 Or decKyaku <= 0 Then
             Me.Fields("KD_SETRITU").Value = 0
         Else
@@ -489,8 +490,8 @@ Public Class RptSK2130_Out
     End Sub
 
     ''' <summary>
-    ''' Non-member columns. This mirrors SubDetail_会員処理 over the H* columns, including the &lt;= 0
-    ''' tests that apply only to the daily figures.
+    ''' Non-member columns. This mirrors SubDetail_会員処理 over the H* columns, including its &lt;= 0
+    ''' tests for the daily figures and the monthly ratio to last year.
     ''' </summary>
     Private Sub SubDetail_非会員処理(ByVal Row_Main As DataRow)
 

@@ -141,14 +141,14 @@ Partial Public Class mFrmSK2130
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(5)
             Select Case e
-                Case .C_FunctionButton.E_設定  'F1:条件設定
+                Case .C_FunctionButton.E_設定  'Shift+F5:設定
                     Dim FrmSK2130_設定 As New FrmSK2130_設定
                     FrmSK2130_設定.ShowDialog()
                     FrmSK2130_設定 = Nothing
 
                     .CntFP.cntsubFP_Disp(1)
 
-                Case .C_FunctionButton.E_終了 'F12:終了/閉じる
+                Case .C_FunctionButton.E_終了 'F1:終了
                     ' The clerk setting is copied back before both forms close.
                     glngIni担当者 = .glngIni担当者
                     .Close()
@@ -205,7 +205,7 @@ Partial Public Class mFrmSK2130
                         End If
                     End If
 
-                Case .C_FunctionButton.E_PDF作成 'F8:PDF作成
+                Case .C_FunctionButton.E_PDF作成 'F7:PDF作成
 
                     If fnc実行条件チェック() = True Then
                         'Form集計処理実行
@@ -231,13 +231,11 @@ Partial Public Class mFrmSK2130
                                 FrmPrintV = Nothing
                             End If
                         Else
-                            With gobjCommDB
-                                gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-                            End With
+                            .CntFP.mcntFPstrMsg = ""
                             .CntFP.cntsubFP_Disp(5)
                         End If
                     End If
-                Case .C_FunctionButton.E_CSV作成 'F6:CSV作成
+                Case .C_FunctionButton.E_CSV作成 'F8:CSV作成
                     If fnc実行条件チェック() = True Then
                         'Form集計処理実行
                         Call subプリント実行処理()

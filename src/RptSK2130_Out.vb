@@ -25,7 +25,7 @@ Public Class RptSK2130_Out
     ''' then, and rows added later are never fetched. The same value becomes the progress bar
     ''' maximum.
     ''' </summary>
-    Dim mintDitailMax As Integer = gdtbMain.Rows.Count                   'ページ行数
+    Dim mintDetailMax As Integer = gdtbMain.Rows.Count                   'ページ行数
     Dim mintMaxPage As Integer                                         'ワークテーブルページ数
     Dim mintPage As Integer                                            'テーブルページ数
     Dim mbln1LinePrint As Boolean                                      '1行印字判断フラグ
@@ -138,7 +138,7 @@ Public Class RptSK2130_Out
 
         ' The progress bar maximum is the row count. FetchData sets the current position after
         ' each row.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
 
     End Sub
     '''*****************************************************************************************
@@ -161,9 +161,9 @@ Public Class RptSK2130_Out
             mintTenpo = CInt(lblH_TENPO_CD.Text)
         End If
 
-        ' EOF ends the detail stream once rows 0 to mintDitailMax - 1 have been served. An empty
+        ' EOF ends the detail stream once rows 0 to mintDetailMax - 1 have been served. An empty
         ' gdtbMain ends on the first call.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If

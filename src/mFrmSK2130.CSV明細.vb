@@ -22,7 +22,7 @@ Partial Public Class mFrmSK2130
 
         Dim Row As DataRow
         Dim RowKyaku As DataRow
-        Dim dblKisyu_KYAKU As Decimal
+        Dim decKyaku As Decimal
         Dim intLoopCnt As Integer = 0
         ' The key order is TENPO then TANTO and has to match gdtbKyaku's primary key. Rows.Find
         ' throws when the table has no primary key. keysTotal searches gdtbTenpoTotal by TENPO
@@ -30,7 +30,7 @@ Partial Public Class mFrmSK2130
         Dim keys(1) As Object
         Dim keysTotal(0) As Object
 
-        dblKisyu_KYAKU = 0
+        decKyaku = 0
 
         '****************************************
         '*   画面の設定.
@@ -97,21 +97,21 @@ Partial Public Class mFrmSK2130
             keys(1) = Row.Item("TANTO")
             RowKyaku = gdtbKyaku.Rows.Find(keys)
             If RowKyaku Is Nothing Then
-                dblKisyu_KYAKU = 0
+                decKyaku = 0
             Else
                 ' Option Strict Off converts the column value to Decimal implicitly. A DBNull
                 ' value raises an exception here.
-                dblKisyu_KYAKU = RowKyaku.Item("D_KYAKU")
+                decKyaku = RowKyaku.Item("D_KYAKU")
             End If
 
             '客一人当り
-            If CDec(Row.Item("D_KOSU")) = 0 Or dblKisyu_KYAKU = 0 Then
+            If CDec(Row.Item("D_KOSU")) = 0 Or decKyaku = 0 Then
                 ' This guard stops division by zero. It writes a bare "0", not "0.0".
                 strData &= 0 & ","
             Else
                 ' For example, 250 items over 100 customers gives "2.5". The "##0.0" format keeps
                 ' one decimal place.
-                strData &= Format(CDec(Row.Item("D_KOSU")) / dblKisyu_KYAKU, "##0.0") & ","
+                strData &= Format(CDec(Row.Item("D_KOSU")) / decKyaku, "##0.0") & ","
             End If
 
             '売上高計
@@ -157,21 +157,21 @@ Partial Public Class mFrmSK2130
 
             ' Reset before the week lookup so the day value is never carried over. The month block
             ' does the same.
-            dblKisyu_KYAKU = 0
+            decKyaku = 0
             keys(0) = Row.Item("TENPO")
             keys(1) = Row.Item("TANTO")
             RowKyaku = gdtbKyaku.Rows.Find(keys)
             If RowKyaku Is Nothing Then
-                dblKisyu_KYAKU = 0
+                decKyaku = 0
             Else
-                dblKisyu_KYAKU = RowKyaku.Item("W_KYAKU")
+                decKyaku = RowKyaku.Item("W_KYAKU")
             End If
 
             '客一人当り
-            If CDec(Row.Item("W_KOSU")) = 0 Or dblKisyu_KYAKU = 0 Then
+            If CDec(Row.Item("W_KOSU")) = 0 Or decKyaku = 0 Then
                 strData &= 0 & ","
             Else
-                strData &= Format(CDec(Row.Item("W_KOSU")) / dblKisyu_KYAKU, "##0.0") & ","
+                strData &= Format(CDec(Row.Item("W_KOSU")) / decKyaku, "##0.0") & ","
             End If
 
             '売上高計
@@ -210,21 +210,21 @@ Partial Public Class mFrmSK2130
             strData &= Row.Item("M_KOSU").ToString & ","
 
 
-            dblKisyu_KYAKU = 0
+            decKyaku = 0
             keys(0) = Row.Item("TENPO")
             keys(1) = Row.Item("TANTO")
             RowKyaku = gdtbKyaku.Rows.Find(keys)
             If RowKyaku Is Nothing Then
-                dblKisyu_KYAKU = 0
+                decKyaku = 0
             Else
-                dblKisyu_KYAKU = RowKyaku.Item("M_KYAKU")
+                decKyaku = RowKyaku.Item("M_KYAKU")
             End If
 
             '客一人当り
-            If CDec(Row.Item("M_KOSU")) = 0 Or dblKisyu_KYAKU = 0 Then
+            If CDec(Row.Item("M_KOSU")) = 0 Or decKyaku = 0 Then
                 strData &= 0 & ","
             Else
-                strData &= Format(CDec(Row.Item("M_KOSU")) / dblKisyu_KYAKU, "##0.0") & ","
+                strData &= Format(CDec(Row.Item("M_KOSU")) / decKyaku, "##0.0") & ","
             End If
 
             '売上高計
@@ -274,11 +274,11 @@ Partial Public Class mFrmSK2130
     ''' </summary>
     Private Sub SubCSV_会員処理(ByRef strData As String, ByVal Row As DataRow)
 
-        Dim dblKisyu_KYAKU As Decimal
+        Dim decKyaku As Decimal
         Dim keys(1) As Object
         Dim keysTotal(0) As Object
 
-        dblKisyu_KYAKU = 0
+        decKyaku = 0
 
         keys(0) = Row.Item("TENPO")
         keys(1) = Row.Item("TANTO")
@@ -297,16 +297,16 @@ Partial Public Class mFrmSK2130
         keys(1) = Row.Item("TANTO")
         RowKyaku = gdtbKyaku.Rows.Find(keys)
         If RowKyaku Is Nothing Then
-            dblKisyu_KYAKU = 0
+            decKyaku = 0
         Else
-            dblKisyu_KYAKU = RowKyaku.Item("KD_KYAKU")
+            decKyaku = RowKyaku.Item("KD_KYAKU")
         End If
 
         '客一人当り
-        If CDec(Row.Item("KD_KOSU")) <= 0 Or dblKisyu_KYAKU = 0 Then
+        If CDec(Row.Item("KD_KOSU")) <= 0 Or decKyaku = 0 Then
             strData &= 0 & ","
         Else
-            strData &= Format(CDec(Row.Item("KD_KOSU")) / dblKisyu_KYAKU, "##0.0") & ","
+            strData &= Format(CDec(Row.Item("KD_KOSU")) / decKyaku, "##0.0") & ","
         End If
 
         '売上高計
@@ -347,21 +347,21 @@ Partial Public Class mFrmSK2130
         strData &= Row.Item("KW_KOSU").ToString & ","
 
 
-        dblKisyu_KYAKU = 0
+        decKyaku = 0
         keys(0) = Row.Item("TENPO")
         keys(1) = Row.Item("TANTO")
         RowKyaku = gdtbKyaku.Rows.Find(keys)
         If RowKyaku Is Nothing Then
-            dblKisyu_KYAKU = 0
+            decKyaku = 0
         Else
-            dblKisyu_KYAKU = RowKyaku.Item("KW_KYAKU")
+            decKyaku = RowKyaku.Item("KW_KYAKU")
         End If
 
         '客一人当り
-        If CDec(Row.Item("KW_KOSU")) <= 0 Or dblKisyu_KYAKU <= 0 Then
+        If CDec(Row.Item("KW_KOSU")) <= 0 Or decKyaku <= 0 Then
             strData &= 0 & ","
         Else
-            strData &= Format(CDec(Row.Item("KW_KOSU")) / dblKisyu_KYAKU, "##0.0") & ","
+            strData &= Format(CDec(Row.Item("KW_KOSU")) / decKyaku, "##0.0") & ","
         End If
 
         '売上高計
@@ -399,21 +399,21 @@ Partial Public Class mFrmSK2130
         strData &= Row.Item("KM_KOSU").ToString & ","
 
 
-        dblKisyu_KYAKU = 0
+        decKyaku = 0
         keys(0) = Row.Item("TENPO")
         keys(1) = Row.Item("TANTO")
         RowKyaku = gdtbKyaku.Rows.Find(keys)
         If RowKyaku Is Nothing Then
-            dblKisyu_KYAKU = 0
+            decKyaku = 0
         Else
-            dblKisyu_KYAKU = RowKyaku.Item("KM_KYAKU")
+            decKyaku = RowKyaku.Item("KM_KYAKU")
         End If
 
         '客一人当り
-        If CDec(Row.Item("KM_KOSU")) <= 0 Or dblKisyu_KYAKU <= 0 Then
+        If CDec(Row.Item("KM_KOSU")) <= 0 Or decKyaku <= 0 Then
             strData &= 0 & ","
         Else
-            strData &= Format(CDec(Row.Item("KM_KOSU")) / dblKisyu_KYAKU, "##0.0") & ","
+            strData &= Format(CDec(Row.Item("KM_KOSU")) / decKyaku, "##0.0") & ","
         End If
 
         '売上高計

@@ -11,7 +11,7 @@ Partial Public Class mFrmSK2130
         Dim intIniCSV_WRITE_Status As Integer
 
 
-        '中止メッセージ表示
+        '書出し中メッセージ表示
         If gobjCommDB.FncGET_MSG(26, 26) Then
             ' The message text is replaced only when the lookup succeeds. Otherwise the
             ' display below shows whatever message was already set.
